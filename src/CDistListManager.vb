@@ -152,9 +152,9 @@ hell:
                 oMF = oNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
                 If Not IsNothing(oMF) Then
                     SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderCount", "1")
-                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderName1", oMF.Name)
-                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderEntryId1", oMF.EntryID)
-                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderStoreId1", oMF.StoreID)
+                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderName0", oMF.Name)
+                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderEntryId0", oMF.EntryID)
+                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "FolderStoreId0", oMF.StoreID)
 
                 End If
 

@@ -230,7 +230,7 @@ ProcError:
 		
 		' this actually will show it, but I'll leave it named this way for now.
 		If lboAllDLs.SelectedIndex <> -1 Then
-			l_olDL = m_allDLs.safeItem(lboAllDLs.SelectedIndex + 1)
+			l_olDL = m_allDLs.SafeItemByName(CStr(lboAllDLs.SelectedItem))
 			If Not l_olDL Is Nothing Then
                 l_olDL.Display()
             End If
@@ -259,7 +259,7 @@ ProcError:
 		
 		' this actually will show it, but I'll leave it named this way for now.
 		If lboMemberships.SelectedIndex <> -1 Then
-			l_olDL = m_allDLs.safeItem(lboMemberships.SelectedIndex + 1)
+			l_olDL = m_allDLs.SafeItemByName(CStr(lboMemberships.SelectedItem))
 			If Not l_olDL Is Nothing Then
                 l_olDL.Display()
             End If

@@ -43,8 +43,8 @@ ErrHandler:
             oDistListItems = New CDistListItems
             oDistListItems.Initialize(m_olNamespace, , txtOldEmailAddress.Text)
 
-            ' Items are indexed from 1 to Count; a zero count leaves the label empty.
-            For lCtr = 1 To oDistListItems.Count
+            ' Items are indexed from 0 to Count - 1; a zero count leaves the label empty.
+            For lCtr = 0 To oDistListItems.Count - 1
                 olDistList = oDistListItems.safeItem(lCtr)
                 sNames = sNames & olDistList.DLName & vbNewLine
                 olDistList = Nothing
