@@ -12,11 +12,15 @@ Public MustInherit Class EngineTest
     Protected Engine As Engine
 
     Protected Sub Start()
+        ClearSettings()
+        Engine = New Engine(Output)
+    End Sub
+
+    Protected Shared Sub ClearSettings()
         Try
             DeleteSetting(CYSUtil.YSUtil_GetAppTitle(), "DistListManager")
         Catch ex As ArgumentException
         End Try
-        Engine = New Engine(Output)
     End Sub
 
     Protected Sub Run(ParamArray commands As String())

@@ -24,6 +24,22 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Start_RunsATypedScript()
+        ClearSettings()
+        Dim typed As New StringWriter
+        Dim standardOut As TextWriter = Console.Out
+        Console.SetIn(New StringReader(String.Join(vbLf, "contact Ann Lee; ann@example.com", "list Team; ann@example.com", "open Team", "show", "quit")))
+        Console.SetOut(typed)
+        Try
+            Program.Main()
+        Finally
+            Console.SetOut(standardOut)
+        End Try
+        Assert.Contains("  Contact Ann Lee: ann@example.com" & Environment.NewLine & "  List Team (1 members): ann@example.com <ann@example.com>", typed.ToString())
+        Assert.Contains("Button Distribution List Members: 1 [Click for more info about this list] enabled", typed.ToString())
+    End Sub
+
+    <Fact>
     Public Sub ExplorerOpen_WritesDefaultsAndAddsTheButtonUnlessUnwanted()
         Start()
         Assert.Equal({"1", "False", "500", "True", "1", "Contacts", Contacts().EntryID, Contacts().StoreID},

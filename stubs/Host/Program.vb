@@ -1,6 +1,6 @@
 ' Stand-in for the engine program: starts the module in the Outlook stand-in, then carries out
 ' one command a line from standard input until "quit" or the end of the input.
-Module Program
+Public Module Program
     <STAThread()> Sub Main()
         Dim engine As New Engine(Console.Out)
         Dim line As String = Console.ReadLine()
