@@ -97,8 +97,8 @@ Namespace Microsoft.Office.Interop.Outlook
 
         ''' <summary>Asks the user for a folder by name; Nothing on Cancel or an unknown name.</summary>
         Public Function PickFolder() As MAPIFolder
-            Dim names As String = String.Join(", ", AllFolders().Select(Function(f) f.Name))
-            Dim answer As String = InputBox("Select a folder: " & names, "Select Folder", "Contacts").Trim()
+            Dim names As String = String.Join(vbCrLf, AllFolders().Select(Function(f) f.Name))
+            Dim answer As String = InputBox("Select a folder:" & vbCrLf & names, "Select Folder", "Contacts").Trim()
             Return AllFolders().Find(Function(f) String.Equals(f.Name, answer, StringComparison.OrdinalIgnoreCase))
         End Function
 
