@@ -35,10 +35,10 @@ Imports ElnetoShared
     Private m_referenceCount As Integer
 
     ''' <summary>
-    ''' Only element 1 is used here, so a second contact inspector overwrites the addresses of the
-    ''' first.
+    ''' The addresses of each open contact inspector, so a second contact inspector does not
+    ''' overwrite the addresses of the first.
     ''' </summary>
-    Private m_oldEmailAddresses(9) As EmailAddresses
+    Private m_oldEmailAddresses As New Dictionary(Of Outlook.Inspector, EmailAddresses)
 
     Private Structure EmailAddresses
         Dim Email1 As String
@@ -123,7 +123,7 @@ hell:
 
         Exit Function
 hell:
-        CYSUtil.YSUtil_MsgBox("Error ocurred during shutdown.  Reason: " & Err.Description, MsgBoxResult.Ok, "DistListManager.YSShutdown")
+        CYSUtil.YSUtil_MsgBox("Error ocurred during shutdown.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.YSShutdown")
     End Function
 
     Private Sub EnsureDefaultSettings()
@@ -177,7 +177,7 @@ hell:
         Exit Function
 
 hell:
-        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description(), MsgBoxResult.Ok, "DistListManager.SendMessage")
+        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description(), MsgBoxStyle.OkOnly, "DistListManager.SendMessage")
     End Function
 
     ''' <summary>
@@ -243,6 +243,7 @@ hell:
         Dim oSafeContact As Object
         Dim oDL As Outlook.DistListItem
         Dim oCmdBar As Office.CommandBar
+        Dim oldAddresses As EmailAddresses
 
         lButtonWanted = GetSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "InspectorButtonWanted", "1")
         If CYSUtil.OutlookTypeName(inspector.CurrentItem) = "ContactItem" Then
@@ -255,9 +256,10 @@ hell:
             ' The addresses are read when the inspector opens, before any edit. They are later
             ' passed to frmMemberships as OldEmail1 to OldEmail3.
             oSafeContact.item = inspector.CurrentItem
-            m_oldEmailAddresses(1).Email1 = oSafeContact.Email1Address
-            m_oldEmailAddresses(1).Email2 = oSafeContact.Email2Address
-            m_oldEmailAddresses(1).Email3 = oSafeContact.Email3Address
+            oldAddresses.Email1 = oSafeContact.Email1Address
+            oldAddresses.Email2 = oSafeContact.Email2Address
+            oldAddresses.Email3 = oSafeContact.Email3Address
+            m_oldEmailAddresses(inspector) = oldAddresses
             oSafeContact = Nothing
         ElseIf CYSUtil.OutlookTypeName(inspector.CurrentItem) = "MailItem" Or CYSUtil.OutlookTypeName(inspector.CurrentItem) = "PostItem" Then
             If lButtonWanted <> 0 Then
@@ -318,6 +320,7 @@ Hell:
         On Error GoTo hell
 
         Dim lButtonWanted As Integer
+        m_oldEmailAddresses.Remove(inspector)
         ' When the count reaches zero or below, list events stop being observed.
         If CYSUtil.OutlookTypeName(inspector.CurrentItem) = "DistListItem" Then
             lButtonWanted = GetSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "InspectorButtonWanted", "1")
@@ -368,6 +371,7 @@ hell:
                 oForm = New frmAddToDL()
                 oForm.MySelection = oSel
                 oForm.ShowDialog()
+                oForm.Dispose()
             End If
             oSel = Nothing
             oExp = Nothing
@@ -384,14 +388,15 @@ hell:
                 iErrLine = 12
                 oForm.MyOutlookApplication = oOLApp
                 oForm.ShowDialog()
+                oForm.Dispose()
             ElseIf CYSUtil.OutlookTypeName(oInsp.CurrentItem) = "ContactItem" Then
                 oForm2 = New frmMemberships()
                 iErrLine = 20
                 oInsp = oOLApp.ActiveInspector()
                 iErrLine = 22
-                oForm2.OldEmail1 = m_oldEmailAddresses(1).Email1
-                oForm2.OldEmail2 = m_oldEmailAddresses(1).Email2
-                oForm2.OldEmail3 = m_oldEmailAddresses(1).Email3
+                oForm2.OldEmail1 = m_oldEmailAddresses(oInsp).Email1
+                oForm2.OldEmail2 = m_oldEmailAddresses(oInsp).Email2
+                oForm2.OldEmail3 = m_oldEmailAddresses(oInsp).Email3
                 iErrLine = 24
                 oForm2.Contact = oInsp.CurrentItem
                 ' Show is modeless, so this returns while the form stays open. The other forms use
@@ -417,11 +422,11 @@ hell:
 
         Exit Function
 hell:
-        CYSUtil.YSUtil_MsgBox("Error occurred at line " & iErrLine & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "DistListManager.YSButtonAction")
+        CYSUtil.YSUtil_MsgBox("Error occurred at line " & iErrLine & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.YSButtonAction")
         ' A failure at 30 comes from reading CurrentItem as a DistListItem, so the real type name
         ' is shown too.
         If iErrLine = 30 Then
-            CYSUtil.YSUtil_MsgBox("Typename: " & TypeName(oInsp.CurrentItem), MsgBoxResult.Ok, "DistListManager.YSButtonAction")
+            CYSUtil.YSUtil_MsgBox("Typename: " & TypeName(oInsp.CurrentItem), MsgBoxStyle.OkOnly, "DistListManager.YSButtonAction")
         End If
     End Function
 
@@ -467,10 +472,9 @@ hell:
         If Not IsNothing(m_engine) Then
             oOLApp = m_engine.olApp
             oInsp = oOLApp.ActiveInspector()
-            If Not IsNothing(oInsp) Then
+            ' Only when the active inspector shows m_dl, so no other item is saved or counted.
+            If Not IsNothing(oInsp) AndAlso oInsp.CurrentItem Is m_dl Then
                 oSafe = CreateObject("SSOutlook.SSSafeDistList")
-                ' The active inspector's item is saved and counted, not m_dl, so the caption
-                ' updated is the active window's.
                 oSafe.Item = oInsp.CurrentItem
                 ' The stored string "True" or "False" is converted to Boolean implicitly, and a
                 ' value that is neither raises. No handler exists in this sub.

@@ -506,7 +506,7 @@ ErrorHandler:
 
             lastLineHandled = 4
             recipientOrRecord = m_selection.Item(itemCount)
-            Call AddRecipientsToDL(recipientOrRecord, DL)
+            If Not AddRecipientsToDL(recipientOrRecord, DL) Then Exit For
 
             recipientOrRecord = Nothing
             lastLineHandled = 48
@@ -537,6 +537,8 @@ ErrorHandler:
         Dim lastLineHandled As Integer
 
         recip = Nothing
+        ' False only when the user cancels at the list limit, which stops the caller's loop.
+        AddRecipientsToDL = True
         lastLineHandled = 6
         ' Mail item recipients are added in one AddMembers call and do not pass through AddRecip.
         ' The size limit, duplicate check and self check do not apply to them.
@@ -596,7 +598,7 @@ ErrorHandler:
                 End If
 
                 lastLineHandled = 120
-                Call AddRecip(DL, recip)
+                AddRecipientsToDL = AddRecip(DL, recip)
 
             Else
 

@@ -292,7 +292,7 @@ ProcError:
 		If cmdSave.Enabled Then
 			' we need to save first
 			MsgBox("You must save your changes before updating all.", MsgBoxStyle.OkOnly, "Distribution List Manager")
-		Else
+		ElseIf Not m_olContact Is Nothing Then
 			' get the proper email addresses
 			l_sOldEmail = ""
 			l_sNewEmail = ""
@@ -473,7 +473,8 @@ ProcError:
 
         On Error GoTo ProcError
 
-        ' Cleared before the work starts, so it stays cleared even if the save ends in ProcError.
+        ' Cleared before the work starts. ProcError enables it again, so changes that a failed save
+        ' left undone can still be saved and are asked about on close.
         cmdSave.Enabled = False
 
         l_membershipDLs = New DistListManagerShared.CDistListItems
@@ -516,6 +517,7 @@ ProcError:
 
         Exit Sub
 ProcError:
+        cmdSave.Enabled = True
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.cmdSave")
     End Sub
 

@@ -65,15 +65,19 @@ ErrHandler:
     Private Sub cmdUpdateNow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdUpdateNow.Click
         Dim oDistListItems As CDistListItems
 
+        ' Nothing is replaced while either address is empty: an empty old address would select
+        ' every list, and an empty new address would leave nothing in place of the old one.
+        If txtOldEmailAddress.Text = "" Or txtNewEmailAddress.Text = "" Then Exit Sub
+
         oDistListItems = New CDistListItems
 
         oDistListItems.Initialize(m_olNamespace, , txtOldEmailAddress.Text)
 
-        ' The old address is removed before the new one is added. The message appears only when
-        ' AddMemberships returns True, and its count is the number of lists found for the old
-        ' address.
-        oDistListItems.QuitMemberships()
+        ' The new address is added first, and the old one is removed only when AddMemberships
+        ' returns True, so a refused or failed add leaves the old address in place. The count in
+        ' the message is the number of lists found for the old address.
         If oDistListItems.AddMemberships(txtNewEmailAddress.Text) Then
+            oDistListItems.QuitMemberships()
             MsgBox(oDistListItems.Count() & " lists updated.", , "Update All Complete")
         End If
         oDistListItems = Nothing

@@ -149,8 +149,8 @@ Public Class JobTests
     <Fact>
     Public Sub UpdateAll_PutsTheNewAddressInPlaceOfTheOld()
         Start()
-        Run("contact Ann Lee; ann@old.com", "list Team; ann@old.com", "list Alpha; bob@example.com", "list Zeta; ANN@old.com",
-            "open Ann Lee", "email Ann Lee; 1; ann@new.com")
+        Run("contact Ann Lee; ann@old.com", "contact Bob Ray; bob@example.com", "list Team; ann@old.com", "list Alpha; bob@example.com",
+            "list Zeta; ANN@old.com", "open Ann Lee", "open Bob Ray", "close", "email Ann Lee; 1; ann@new.com")
         Dim seen As String = Nothing
         Using dialogs As New Dialogs()
             dialogs.Form("frmMemberships", Sub(f) Dialogs.Click(f, "cmdUpdateAll")) _
@@ -193,14 +193,14 @@ Public Class JobTests
     <Fact>
     Public Sub DeletedContact_CanLeaveItsLists()
         Start()
-        Run("contact Ann Lee; ann@example.com", "list Team; ann@example.com; bob@example.com", "list Alpha; ann@example.com")
+        Run("contact Ann Lee; ann@example.com", "list Team; ; ann@example.com; bob@example.com", "list Alpha; ann@example.com")
         Using dialogs As New Dialogs()
             dialogs.Answer("Yes")
             Run("delete Ann Lee")
             Assert.Equal({"Ann Lee belonged to 2 distribution lists.  Do you want to remove this contact from those distribution lists?"}, dialogs.Shown)
         End Using
         Dim shown As String = Show()
-        Assert.Contains("List Team (1 members): bob@example.com <bob@example.com>", shown)
+        Assert.Contains("List Team (2 members):  <>, bob@example.com <bob@example.com>", shown)
         Assert.Contains("List Alpha (0 members): ", shown)
     End Sub
 End Class

@@ -68,15 +68,16 @@ Public Class RuleTests
     <Fact>
     Public Sub ListLimit_RefusesTheMemberThatWouldReachIt()
         Start()
-        Run("contact Ann Lee; ann@example.com", "list Small; bob@example.com", "list Full; carl@example.com; dan@example.com",
-            "folder Contacts", "select Ann Lee")
+        Run("contact Ann Lee; ann@example.com", "contact Bob Ray; bob@example.com", "contact Eve Day; eve@example.com",
+            "list Small; bob@example.com", "list Full; carl@example.com; dan@example.com", "folder Contacts", "select Ann Lee; Bob Ray; Eve Day")
         SetSetting("ListLimit", "3")
         SetSetting("LastNameUsed", "Full")
         SetSetting("LastNameEntryId", Contacts().Items.Find("[DLName] = 'Full'").EntryID)
         Using dialogs As New Dialogs()
-            dialogs.Form("frmAddToDL", Sub(f) Dialogs.Click(f, "cmdOK")).Answer("OK")
+            dialogs.Form("frmAddToDL", Sub(f) Dialogs.Click(f, "cmdOK")).Answer("OK").Answer("Cancel")
             Run("click Add To Distribution List")
-            Assert.Equal({"Warning: Reached the limit of distribution list 'Full'.  Recipient 'ann@example.com' was not added.  Press OK to continue, Cancel to skip processing more recipients."}, dialogs.Shown)
+            Assert.Equal({"Warning: Reached the limit of distribution list 'Full'.  Recipient 'ann@example.com' was not added.  Press OK to continue, Cancel to skip processing more recipients.",
+                          "Warning: Reached the limit of distribution list 'Full'.  Recipient 'bob@example.com' was not added.  Press OK to continue, Cancel to skip processing more recipients."}, dialogs.Shown)
         End Using
 
         Dim all As CDistListItems = Lists(Nothing, "")
@@ -89,6 +90,30 @@ Public Class RuleTests
         Dim shown As String = Show()
         Assert.Contains("List Small (2 members): bob@example.com <bob@example.com>, eve@example.com <eve@example.com>", shown)
         Assert.Contains("List Full (2 members): carl@example.com <carl@example.com>, dan@example.com <dan@example.com>", shown)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateAll_KeepsTheOldAddressWhenTheNewIsEmptyOrRefused()
+        Start()
+        Run("contact Ann Lee; ann@old.com", "list Full; ann@old.com; x@example.com; y@example.com", "list Team; ann@old.com",
+            "open Ann Lee", "email Ann Lee; 1; ")
+        SetSetting("ListLimit", "3")
+        Using dialogs As New Dialogs()
+            dialogs.Form("frmMemberships", Sub(f) Dialogs.Click(f, "cmdUpdateAll")) _
+                   .Form("frmUpdateAll", Sub(f)
+                                             Dialogs.Click(f, "cmdUpdateNow")
+                                             Dialogs.Find(Of TextBox)(f, "txtNewEmailAddress").Text = "ann@new.com"
+                                             Dialogs.Click(f, "cmdUpdateNow")
+                                         End Sub) _
+                   .Answer("OK").Answer("OK") _
+                   .Form("frmMemberships", Sub(f) Dialogs.Click(f, "cmdExit"))
+            Run("click Inspect Distribution List Memberships")
+            Assert.Equal({"Error occurred: Reached the limit of distribution list 'Full'.  ann@new.com was not added.",
+                          "Warning: Reached the limit of distribution list 'Full'.  ann@new.com was not added."}, dialogs.Shown)
+        End Using
+        Dim shown As String = Show()
+        Assert.Contains("List Full (3 members): ann@old.com <ann@old.com>, x@example.com <x@example.com>, y@example.com <y@example.com>", shown)
+        Assert.Contains("List Team (2 members): ann@old.com <ann@old.com>, ann@new.com <ann@new.com>", shown)
     End Sub
 
     <Fact>

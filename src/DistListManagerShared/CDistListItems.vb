@@ -343,7 +343,10 @@ Err_Handler:
 					'UPGRADE_NOTE: Object member may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 					member = safeDL.GetMember(K)
 					tmp = LCase(member.Address)
-					If tmp = m_contactEmail1Address Then
+					If tmp = "" Then
+						' Members with no address are skipped so they never match an empty contact
+						' address slot.
+					ElseIf tmp = m_contactEmail1Address Then
 						recip = safeMAPIUtils.CreateRecipient(m_contactEmail1Address)
 						safeDL.RemoveMember(recip)
 						WriteToLog("Removed " & m_contactEmail1Address & _
@@ -420,7 +423,7 @@ Err_Handler:
 				' maxCount.
 				If safeDL.MemberCount + 1 >= maxCount Then
                     Call YSUtil_MsgBox("Error occurred: Reached the limit of distribution list '" _
-                          & safeDL.DLName & "'.  " & emailAddress & " was not added.", MsgBoxResult.Ok, "DistListManager.AddMemberships")
+                          & safeDL.DLName & "'.  " & emailAddress & " was not added.", MsgBoxStyle.OkOnly, "DistListManager.AddMemberships")
                     MsgBox("Warning: Reached the limit of distribution list '" _
                         & safeDL.DLName & "'.  " & emailAddress & " was not added.", MsgBoxStyle.OkOnly, "Distribution List Manager")
 					AddMemberships = False
@@ -434,9 +437,9 @@ Err_Handler:
 					' changed if a later one fails.
 					safeDL.Save()
 					WriteToLog("Saved " & safeDL.DLName, "AddMemberships")
-					' The result reflects only the last list in m_DLs: True if that list took the
-					' address, False if it was refused, and False when m_DLs is empty.
-					AddMemberships = True
+					' Only the first list sets True, so the result is True only when every list in
+					' m_DLs took the address, and False when m_DLs is empty.
+					If J = 0 Then AddMemberships = True
 				End If
 				'UPGRADE_NOTE: Object recip may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 				recip = Nothing
@@ -450,10 +453,10 @@ Err_Handler:
 			
 			Exit Function
 			
-' Lists saved before the failure keep the new address, and the function returns whatever result
-' the last handled list set.
+' Lists saved before the failure keep the new address, and the function returns False.
 Err_Handler: 
 			
+            AddMemberships = False
             Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.AddMemberships")
 
         End Function
