@@ -480,7 +480,7 @@ hell:
                 ' value that is neither raises. No handler exists in this sub.
                 bSaveWanted = GetSetting(CYSUtil.YSUtil_GetAppTitle, "DistListManager", "SaveWanted", True)
                 If bSaveWanted = True Then
-                    CObj(oSafe).Save()
+                    oSafe.Save()
                 End If
                 oCmdBtn = m_engine.YSFindButtonInspector(m_inspectorDistListTooltip, oInsp)
                 If Not IsNothing(oCmdBtn) Then

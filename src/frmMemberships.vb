@@ -124,7 +124,7 @@ ProcError:
 		Dim l_lngIndex As Integer
 		
 		On Error GoTo ProcError
-        Call YSUtil_SetTheme(CType(Me, System.Object))
+        Call YSUtil_SetTheme(Me)
 		
 		' cmdSave.Enabled is the only record of unsaved changes. FormClosing and
 		' cmdUpdateAll_Click both read it.
@@ -468,7 +468,6 @@ ProcError:
         Dim l_olNameSpace As Outlook.NameSpace
         Dim l_ssSafeContact As Object
         Dim l_membershipDLs As DistListManagerShared.CDistListItems
-        Dim l_olRecipient As Object
         Dim l_sLog As String
 
         On Error GoTo ProcError
@@ -510,7 +509,6 @@ ProcError:
                 l_olDL.Save()
                 l_sLog = "Saved " & l_olDL.DLName
                 DistListManagerShared.DistListRoutines.WriteToLog(l_sLog, "SaveMemberships")
-                l_olRecipient = Nothing
             End If
             l_olDL = Nothing
         Next l_Lngcounter

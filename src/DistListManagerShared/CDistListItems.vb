@@ -56,7 +56,6 @@ Namespace DistListManagerShared
             Dim folderStoreId As String
             Dim items As Outlook.Items
             Dim safeMainDL As Redemption.SafeDistList
-            Dim lTmp As Integer
             Dim K As Integer
             Dim mainDLEntry As Outlook.DistListItem
             Dim member As Redemption.SafeRecipient
@@ -198,11 +197,9 @@ Namespace DistListManagerShared
                                 'is a match with the contact
                                 '
                                 lineNumber = 293
-                                lTmp = safeMainDL.MemberCount
-
                                 ' Members are numbered from 1, and a list with no members skips
                                 ' the loop.
-                                For K = 1 To lTmp
+                                For K = 1 To safeMainDL.MemberCount
                                     lineNumber = 294
                                     member = safeMainDL.GetMember(K)
                                     lineNumber = 295

@@ -39,13 +39,7 @@ Public Module DistListRoutines
 ' On any failure, such as olContact lacking one of these late-bound members, the user sees a
 ' message and the function returns Nothing instead of a name.
 ProcError:
-        Dim prompt As String
-        Dim msgButtons As MsgBoxResult
-        Dim procName As String
-        prompt = "Error occurred.  Reason: " & Err.Description
-        msgButtons = 0
-        procName = "DistListManager.GetWholeName"
-        YSUtil_MsgBox(prompt, msgButtons, procName)
+        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.GetWholeName")
         Exit Function
 
     End Function
