@@ -48,7 +48,7 @@ Friend Class frmAddToDL
 
             Exit Property
 ErrorHandler:
-            Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.MySelection")
+            Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.MySelection")
         End Set
 	End Property
 	
@@ -249,7 +249,7 @@ ErrorHandler:
 
 ErrorHandler:
 
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last Line Number: " & lastFolderHandled & "; Reason: " & Err.Description, 0, "DistListManager.frmAddToDL.Form_Load")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last Line Number: " & lastFolderHandled & "; Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.Form_Load")
 
     End Sub
 
@@ -269,7 +269,7 @@ ErrorHandler:
 
 ErrorHandler:
 
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.InitializeSelfRemovalNames")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.InitializeSelfRemovalNames")
 
 
     End Sub
@@ -456,9 +456,9 @@ ErrorHandler:
         ' appears only for errors on that path.
         If lastIndex >= 14 And Not folderSelected Is Nothing Then
             m = "Error occurred during processing of folder '" & folderSelected.Name & "' at line " & lastIndex & "; Reason: " & Err.Description
-            Call ElnetoShared.CYSUtil.YSUtil_MsgBox(m, 0, "DistListManager.frmAddToDL.cmdOK")
+            Call ElnetoShared.CYSUtil.YSUtil_MsgBox(m, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.cmdOK")
         Else
-            Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred at line number: " & lastIndex & "; Reason: " & Err.Description, 0, "DistListManager.frmAddToDL.cmdOK")
+            Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred at line number: " & lastIndex & "; Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.cmdOK")
         End If
         Call Err.Clear()
         oDL = Nothing
@@ -524,7 +524,7 @@ ErrorHandler:
 ErrorHandler:
 
 
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last line number: " & lastLineHandled & ";  Reason: " & Err.Description, 0, "DistListManager.AddDLMembers")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last line number: " & lastLineHandled & ";  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.AddDLMembers")
     End Sub
 
     Private Function AddRecipientsToDL(ByRef olItem As Object, ByRef DL As Object) As Boolean
@@ -626,7 +626,7 @@ ErrorHandler:
 
 ErrorHandler:
 
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last line number: " & lastLineHandled & ";  Reason: " & Err.Description, 0, "DistListManager.AddRecipientsToDL")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last line number: " & lastLineHandled & ";  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.AddRecipientsToDL")
 
     End Function
 
@@ -710,7 +710,7 @@ ErrorHandler:
 ErrorHandler:
 
         myString = "Error occurred at " & lastLineHandled & ".  Reason: " & Err.Description
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox(myString, 0, "DistListManager.AddRecip")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox(myString, MsgBoxStyle.OkOnly, "DistListManager.AddRecip")
 
     End Function
 
@@ -743,7 +743,7 @@ ErrorHandler:
 
 ErrorHandler:
 
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred checking for doubles.  Reason: " & Err.Description, 0, "DistListManager.IsOnList")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred checking for doubles.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.IsOnList")
 
 
     End Function
@@ -804,7 +804,7 @@ ErrorHandler:
 ErrorHandler:
 
         myString = "Error occurred.  Reason: " & Err.Description
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox(myString, 0, "DistListManager.IsMe")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox(myString, MsgBoxStyle.OkOnly, "DistListManager.IsMe")
 
     End Function
 End Class

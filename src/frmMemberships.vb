@@ -43,7 +43,7 @@ Friend Class frmMemberships
 			Contact = m_olContact
 			Exit Property
 ProcError: 
-			YSUtil_MsgBox("Error occurred getting contact.  Reason: " & Err.Description, 0, "DistListManager.frmMemberships")
+			YSUtil_MsgBox("Error occurred getting contact.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmMemberships")
 		End Get
 		Set(ByVal objValue As Object)
 			' The contact must be set before the form loads. Load, Save and Update All all read
@@ -52,7 +52,7 @@ ProcError:
 			m_olContact = objValue
 			Exit Property
 ProcError: 
-			YSUtil_MsgBox("Error occurred setting contact.  Reason: " & Err.Description, 0, "DistListManager.frmMemberships")
+			YSUtil_MsgBox("Error occurred setting contact.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmMemberships")
 		End Set
 	End Property
 	'
@@ -183,7 +183,7 @@ ProcError:
 		
 		Exit Sub
 ProcError: 
-		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.frmMemberships.Form_Load")
+		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmMemberships.Form_Load")
 	End Sub
     Private Sub frmMemberships_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim l_lngResponse As MsgBoxResult
@@ -516,7 +516,7 @@ ProcError:
         Exit Sub
 ProcError:
         cmdSave.Enabled = True
-        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.cmdSave")
+        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.cmdSave")
     End Sub
 
     '**************************************************************************************************************

@@ -17,7 +17,7 @@ Friend Class frmUpdateAll
             Session = m_olNamespace
             Exit Property
 ErrHandler: 
-            YSUtil_MsgBox("Error occurred getting session.  Reason: " & Err.Description, 0, "DistListManager.frmUpdateAll")
+            YSUtil_MsgBox("Error occurred getting session.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmUpdateAll")
             Exit Property
         End Get
         Set(ByVal value As Object)
@@ -27,7 +27,7 @@ ErrHandler:
             m_olNamespace = value
             Exit Property
 ErrHandler: 
-            YSUtil_MsgBox("Error occurred setting session.  Reason: " & Err.Description, 0, "DistListManager.frmUpdateAll")
+            YSUtil_MsgBox("Error occurred setting session.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmUpdateAll")
             Exit Property
         End Set
     End Property

@@ -262,7 +262,7 @@ Namespace DistListManagerShared
 Err_Handler:
             Call YSUtil_MsgBox("Error occurred.  Last line number: " & CStr(lineNumber) & _
                 "; Reason: " _
-                & Err.Description, 0, "DistListManager.CDistListItems.Initialize")
+                & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.CDistListItems.Initialize")
 
         End Sub
 
@@ -454,7 +454,7 @@ Err_Handler:
 Err_Handler: 
 			
             AddMemberships = False
-            Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "DistListManager.AddMemberships")
+            Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.AddMemberships")
 
         End Function
 	End Class
