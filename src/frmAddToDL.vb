@@ -98,13 +98,13 @@ ErrorHandler:
 
         ' Step marker shown in the error message. Keep each value unique so a report points to one
         ' step.
-        Dim lastFolderHandled As Integer
+        Dim lastLineHandled As Integer
         Dim [nameSpace] As Microsoft.Office.Interop.Outlook.NameSpace
         Dim nameSpaceFolder As Microsoft.Office.Interop.Outlook.MAPIFolder
         Dim folderCount As Integer
 
         Call ElnetoShared.CYSUtil.YSUtil_SetTheme(Me)
-        lastFolderHandled = 2
+        lastLineHandled = 2
 
         m_warned = False
 
@@ -114,10 +114,10 @@ ErrorHandler:
             m_olApp = m_selection.Application
         End If
 
-        lastFolderHandled = 4
+        lastLineHandled = 4
         [nameSpace] = m_olApp.GetNamespace("MAPI")
 
-        lastFolderHandled = 6
+        lastLineHandled = 6
 
         Dim lastUsedName As String
         Dim lastUsedEntryId As String
@@ -135,34 +135,34 @@ ErrorHandler:
 
         m_DLs = New Collection
 
-        Dim x As Integer
+        Dim listsFound As Integer
 
-        x = 0
+        listsFound = 0
         Dim i As Integer
         Dim defaultItem As Integer
         defaultItem = 1
 
-        lastFolderHandled = 8
+        lastLineHandled = 8
         ' With no saved settings, this loops once over a folder named "Contacts" with ID
         ' "Uninitialized". That resolves to the default Contacts folder below.
         folderCount = VB.GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "FolderCount", "1")
-        lastFolderHandled = 10
+        lastLineHandled = 10
         For i = 0 To folderCount - 1
 
             folderName = VB.GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "FolderName" & CStr(i), "Contacts")
             folderID = VB.GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "FolderEntryId" & CStr(i), "Uninitialized")
             storeID = VB.GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "FolderStoreId" & CStr(i), "Not Found")
-            lastFolderHandled = 12
+            lastLineHandled = 12
             ' The folder name default is "Contacts", so a folder is skipped only when "Not Found"
             ' is actually stored under its name.
             If folderName <> "Not Found" Then
                 If folderID = "Uninitialized" Then
-                    lastFolderHandled = 14
+                    lastLineHandled = 14
                     nameSpaceFolder = [nameSpace].GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
                     folderID = nameSpaceFolder.EntryID
                     nameSpaceFolder = Nothing
                 End If
-                lastFolderHandled = 20
+                lastLineHandled = 20
                 ' A folder that cannot be opened by ID is retried with its store ID, then logged
                 ' and skipped. Err.Clear and the handler reset must follow, or a failed lookup
                 ' would stay pending.
@@ -177,37 +177,37 @@ ErrorHandler:
                 Call Err.Clear()
 
                 On Error GoTo ErrorHandler
-                lastFolderHandled = 24
+                lastLineHandled = 24
                 If nameSpaceFolder Is Nothing = False Then
-                    lastFolderHandled = 26
+                    lastLineHandled = 26
                     Dim oItems As Microsoft.Office.Interop.Outlook.Items
                     oItems = nameSpaceFolder.Items
 
-                    Dim newDistList As Microsoft.Office.Interop.Outlook.DistListItem
-                    lastFolderHandled = 28
-                    newDistList = oItems.Find("[MessageClass] = 'IPM.DistList'")
-                    lastFolderHandled = 30
-                    Do While Not newDistList Is Nothing
+                    Dim foundDistList As Microsoft.Office.Interop.Outlook.DistListItem
+                    lastLineHandled = 28
+                    foundDistList = oItems.Find("[MessageClass] = 'IPM.DistList'")
+                    lastLineHandled = 30
+                    Do While Not foundDistList Is Nothing
 
-                        lastFolderHandled = 32
-                        x = x + 1
+                        lastLineHandled = 32
+                        listsFound = listsFound + 1
 
                         ' Keep the combo box add and the m_DLs add paired and in the same order,
                         ' because cmdOK maps the selected index straight into m_DLs.
-                        cboExistingDistributionList.Items.Add(newDistList.DLName & " (" & newDistList.MemberCount & " members)")
-                        m_DLs.Add(newDistList)
+                        cboExistingDistributionList.Items.Add(foundDistList.DLName & " (" & foundDistList.MemberCount & " members)")
+                        m_DLs.Add(foundDistList)
 
                         ' A list is preselected only when both its name and its entry ID match the
                         ' saved values. Otherwise defaultItem stays 1 and the first list found is
                         ' selected.
-                        If newDistList.DLName = lastUsedName Then
-                            If newDistList.EntryID = lastUsedEntryId Then
-                                defaultItem = x
+                        If foundDistList.DLName = lastUsedName Then
+                            If foundDistList.EntryID = lastUsedEntryId Then
+                                defaultItem = listsFound
                             End If
                         End If
 
-                        newDistList = Nothing
-                        newDistList = oItems.FindNext
+                        foundDistList = Nothing
+                        foundDistList = oItems.FindNext
 
                     Loop
 
@@ -223,7 +223,7 @@ ErrorHandler:
 
         ' The existing-list option is chosen only if at least one list was found. This overrides
         ' the choice made from LastNameUsed above.
-        If x > 0 Then
+        If listsFound > 0 Then
 
             cboExistingDistributionList.SelectedIndex = defaultItem - 1
             optDistListExisting.Checked = True
@@ -249,7 +249,7 @@ ErrorHandler:
 
 ErrorHandler:
 
-        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last Line Number: " & lastFolderHandled & "; Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.Form_Load")
+        Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred.  Last Line Number: " & lastLineHandled & "; Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.Form_Load")
 
     End Sub
 
@@ -284,13 +284,13 @@ ErrorHandler:
         Dim newDistList As Microsoft.Office.Interop.Outlook.DistListItem
         Dim oDL As Object
         Dim itemIndex As Integer
-        Dim lastIndex As Integer
-        Dim newMemberCount As Integer
+        Dim lastLineHandled As Integer
+        Dim memberCountBefore As Integer
         Dim delta As Integer
-        Dim m As String
-        Dim oldDefaultFolder As Microsoft.Office.Interop.Outlook.MAPIFolder
+        Dim message As String
+        Dim defaultContactsFolder As Microsoft.Office.Interop.Outlook.MAPIFolder
 
-        lastIndex = 2
+        lastLineHandled = 2
 
         ' AddRecipientsToDL creates its recipients through m_utils, so it must exist before any
         ' members are added. It is released by Cleanup after both branches.
@@ -299,87 +299,87 @@ ErrorHandler:
         If optDistListNew.Checked = True Then
 
 
-            lastIndex = 4
+            lastLineHandled = 4
 
             ' Get the distribution list item in which to place this recipient, as well as
             ' any other recipients that are selected
 
             [nameSpace] = m_olApp.GetNamespace("MAPI")
 
-            lastIndex = 8
+            lastLineHandled = 8
             MsgBox("Choose the folder where this distribution list should be contained.", MsgBoxStyle.OkOnly, "Distribution List Manager")
 
-            lastIndex = 10
+            lastLineHandled = 10
             folderSelected = [nameSpace].PickFolder
 
-            lastIndex = 12
+            lastLineHandled = 12
             If folderSelected Is Nothing = False Then
 
-                lastIndex = 14
+                lastLineHandled = 14
                 folder = CreateObject("SSOutlook.SSMAPIFolder")
-                lastIndex = 16
+                lastLineHandled = 16
                 folder.item = folderSelected
 
-                lastIndex = 18
+                lastLineHandled = 18
                 items = folder.Items
 
-                lastIndex = 20
+                lastLineHandled = 20
                 If items Is Nothing = False Then
 
-                    lastIndex = 22
+                    lastLineHandled = 22
                     newDistList = m_olApp.CreateItem(Outlook.OlItemType.olDistributionListItem)
 
-                    lastIndex = 26
+                    lastLineHandled = 26
                     oDL = CreateObject("SSOutlook.SSSafeDistList")
-                    lastIndex = 28
+                    lastLineHandled = 28
                     oDL.item = newDistList
-                    lastIndex = 30
+                    lastLineHandled = 30
                     oDL.DLName = txtNewDistributionListName.Text
-                    lastIndex = 32
-                    newMemberCount = oDL.memberCount
+                    lastLineHandled = 32
+                    memberCountBefore = oDL.memberCount
 
                     ' An e-mail item takes precedence over the selection. Only its recipients are
                     ' added.
                     If m_olItem Is Nothing = False Then
-                        lastIndex = 34
+                        lastLineHandled = 34
                         Call AddRecipientsToDL(m_olItem, oDL)
                         If Not oDL.Saved Then
-                            lastIndex = 35
+                            lastLineHandled = 35
                             oDL.Save()
                         End If
                     Else
-                        lastIndex = 36
+                        lastLineHandled = 36
                         Call AddDLMembers(oDL)
                     End If
 
-                    lastIndex = 38
+                    lastLineHandled = 38
                     Call VB.SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "LastNameUsed", oDL.DLName)
-                    lastIndex = 40
+                    lastLineHandled = 40
                     Call VB.SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "LastNameEntryId", oDL.EntryID)
-                    lastIndex = 42
-                    m = "New DL: " & oDL.DLName
-                    Call DistListManagerShared.DistListRoutines.WriteToLog(m, "frmAddToDL.OK")
-                    m = "MemberCount: " & oDL.memberCount
-                    Call DistListManagerShared.DistListRoutines.WriteToLog(m, "frmAddToDL.OK")
+                    lastLineHandled = 42
+                    message = "New DL: " & oDL.DLName
+                    Call DistListManagerShared.DistListRoutines.WriteToLog(message, "frmAddToDL.OK")
+                    message = "MemberCount: " & oDL.memberCount
+                    Call DistListManagerShared.DistListRoutines.WriteToLog(message, "frmAddToDL.OK")
                     ' delta is the member count after the run minus the count before it. For
                     ' example, 3 before and 7 after reports "Added 4 new members". Zero or less
                     ' shows no message.
-                    delta = oDL.memberCount - newMemberCount
+                    delta = oDL.memberCount - memberCountBefore
                     If delta = 1 Then
                         MsgBox("Added " & delta & " new member to " & oDL.DLName, MsgBoxStyle.OkOnly, "Distribution List Manager")
                     ElseIf delta > 1 Then
                         MsgBox("Added " & delta & " new members to " & oDL.DLName, MsgBoxStyle.OkOnly, "Distribution List Manager")
                     End If
 
-                    lastIndex = 44
+                    lastLineHandled = 44
                     ' The new list is moved only when the folder the user picked differs from the
                     ' default Contacts folder.
-                    oldDefaultFolder = [nameSpace].GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
-                    If folderSelected.EntryID <> oldDefaultFolder.EntryID Then
+                    defaultContactsFolder = [nameSpace].GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
+                    If folderSelected.EntryID <> defaultContactsFolder.EntryID Then
                         oDL.Move(folderSelected)
                     End If
-                    oldDefaultFolder = Nothing
-                    lastIndex = 46
+                    defaultContactsFolder = Nothing
+                    lastLineHandled = 46
                     oDL = Nothing
                     newDistList = Nothing
 
@@ -396,37 +396,37 @@ ErrorHandler:
 
         Else
 
-            lastIndex = 80
+            lastLineHandled = 80
             ' The combo box is 0-based and the Collection is 1-based. Entry i in the combo box
             ' matches item i+1 in m_DLs only while both are filled together in Form_Load.
             itemIndex = cboExistingDistributionList.SelectedIndex + 1
 
-            lastIndex = 82
+            lastLineHandled = 82
             oDL = CreateObject("SSOutlook.SSSafeDistList")
-            lastIndex = 84
+            lastLineHandled = 84
             newDistList = m_DLs.Item(itemIndex)
 
-            lastIndex = 88
+            lastLineHandled = 88
             oDL.item = newDistList
-            lastIndex = 90
-            newMemberCount = oDL.memberCount
+            lastLineHandled = 90
+            memberCountBefore = oDL.memberCount
             If m_olItem Is Nothing = False Then
-                lastIndex = 92
+                lastLineHandled = 92
                 Call AddRecipientsToDL(m_olItem, oDL)
             Else
-                lastIndex = 94
+                lastLineHandled = 94
                 Call AddDLMembers(oDL)
             End If
-            lastIndex = 96
+            lastLineHandled = 96
             Call VB.SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "LastNameUsed", oDL.DLName)
             Call VB.SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "LastNameEntryId", oDL.EntryID)
-            lastIndex = 98
-            m = "DL: " & oDL.DLName
-            Call DistListManagerShared.DistListRoutines.WriteToLog(m, "frmAddToDL.OK")
-            m = "MemberCount: " & oDL.memberCount
-            Call DistListManagerShared.DistListRoutines.WriteToLog(m, "frmAddToDL.OK")
+            lastLineHandled = 98
+            message = "DL: " & oDL.DLName
+            Call DistListManagerShared.DistListRoutines.WriteToLog(message, "frmAddToDL.OK")
+            message = "MemberCount: " & oDL.memberCount
+            Call DistListManagerShared.DistListRoutines.WriteToLog(message, "frmAddToDL.OK")
 
-            delta = oDL.memberCount - newMemberCount
+            delta = oDL.memberCount - memberCountBefore
             If delta = 1 Then
                 MsgBox("Added " & delta & " new member to " & oDL.DLName, MsgBoxStyle.OkOnly, "Distribution List Manager")
             ElseIf delta > 1 Then
@@ -454,11 +454,11 @@ ErrorHandler:
 
         ' folderSelected is only assigned when a new list is being created, so the folder name
         ' appears only for errors on that path.
-        If lastIndex >= 14 And Not folderSelected Is Nothing Then
-            m = "Error occurred during processing of folder '" & folderSelected.Name & "' at line " & lastIndex & "; Reason: " & Err.Description
-            Call ElnetoShared.CYSUtil.YSUtil_MsgBox(m, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.cmdOK")
+        If lastLineHandled >= 14 And Not folderSelected Is Nothing Then
+            message = "Error occurred during processing of folder '" & folderSelected.Name & "' at line " & lastLineHandled & "; Reason: " & Err.Description
+            Call ElnetoShared.CYSUtil.YSUtil_MsgBox(message, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.cmdOK")
         Else
-            Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred at line number: " & lastIndex & "; Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.cmdOK")
+            Call ElnetoShared.CYSUtil.YSUtil_MsgBox("Error occurred at line number: " & lastLineHandled & "; Reason: " & Err.Description, MsgBoxStyle.OkOnly, "DistListManager.frmAddToDL.cmdOK")
         End If
         Call Err.Clear()
         oDL = Nothing
@@ -634,11 +634,11 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         Dim myString As String
-        Dim length As Integer
+        Dim listLimit As Integer
         Dim lastLineHandled As Integer
         Dim messageResult As MsgBoxResult
-        Dim shouldCheckForListSize As Boolean
-        Dim checkSize As Boolean
+        Dim shouldCheckForDuplicates As Boolean
+        Dim alreadyOnList As Boolean
 
         AddRecip = True
 
@@ -648,13 +648,13 @@ ErrorHandler:
             myString = "Check Adding recipient: " & recip.Name & "; " & recip.Address
             Call DistListManagerShared.DistListRoutines.WriteToLog(myString, "AddRecip")
 
-            length = VB.GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "ListLimit", "500")
+            listLimit = VB.GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "DistListManager", "ListLimit", "500")
 
             lastLineHandled = 4
             ' The limit counts the member about to be added, so with the default ListLimit of 500
             ' a recipient is refused once the list already has 499 members. Returning True lets
             ' the caller go on with the next recipient after OK, and False means Cancel.
-            If DL.memberCount + 1 >= length Then
+            If DL.memberCount + 1 >= listLimit Then
                 lastLineHandled = 6
                 myString = "Error occurred.  Reached the limit of distribution list '" & DL.DLName & "'.  Recipient '" & recip.Name & "' was not added."
                 Call DistListManagerShared.DistListRoutines.WriteToLog(myString, "DistListManager.AddRecip")
@@ -667,23 +667,23 @@ ErrorHandler:
             Else
 
                 lastLineHandled = 8
-                shouldCheckForListSize = True
+                shouldCheckForDuplicates = True
                 ' Duplicate checking is turned off for selections of more than 100 items. IsOnList
                 ' walks every member for each recipient, so the cost grows with list size times
                 ' selection size. Large batches can therefore add an address that is already on
                 ' the list.
                 If m_selection Is Nothing = False Then
                     If m_selection.Count > 100 Then
-                        shouldCheckForListSize = False
+                        shouldCheckForDuplicates = False
                     End If
                 End If
-                If shouldCheckForListSize Then
-                    checkSize = IsOnList(DL, recip)
+                If shouldCheckForDuplicates Then
+                    alreadyOnList = IsOnList(DL, recip)
                 Else
-                    checkSize = False
+                    alreadyOnList = False
                 End If
                 lastLineHandled = 10
-                If checkSize = False Then
+                If alreadyOnList = False Then
 
                     ' The self check runs only after the duplicate check has passed. Returning
                     ' True skips this recipient but tells the caller to keep going.

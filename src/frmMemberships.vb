@@ -119,7 +119,7 @@ ProcError:
 		Dim l_sName As String
 		Dim l_olAppNameSpace As Outlook.NameSpace
 		Dim l_olDL As Object
-		Dim l_Lngcounter As Integer
+		Dim l_lngCounter As Integer
 		Dim l_sMember As String
 		Dim l_lngIndex As Integer
 		
@@ -143,12 +143,12 @@ ProcError:
 			m_membershipDLs.Initialize(l_olAppNameSpace, m_olContact, "")
 			' fill the list
 			lboMemberships.Items.Clear()
-			For l_lngcounter = 0 To m_membershipDLs.Count() - 1
-				l_olDL = m_membershipDLs.safeItem(l_lngcounter)
+			For l_lngCounter = 0 To m_membershipDLs.Count() - 1
+				l_olDL = m_membershipDLs.safeItem(l_lngCounter)
                 l_sMember = l_olDL.DLName & " (" & l_olDL.memberCount & " members)"
-				lboMemberships.Items.Insert(l_lngcounter, l_sMember)
+				lboMemberships.Items.Insert(l_lngCounter, l_sMember)
 				l_olDL = Nothing
-			Next l_lngcounter
+			Next l_lngCounter
 			
 			' init the allDLs class and get all DLs (we complicate things a bit here -
 			' because we are looking for DL-*.pst files, we need to pass in a null
@@ -161,8 +161,8 @@ ProcError:
 			' Counts only the rows actually inserted, so insert positions stay contiguous while
 			' lists are skipped.
 			l_lngIndex = 0
-			For l_Lngcounter = 0 To m_allDLs.Count() - 1
-				l_olDL = m_allDLs.safeItem(l_Lngcounter)
+			For l_lngCounter = 0 To m_allDLs.Count() - 1
+				l_olDL = m_allDLs.safeItem(l_lngCounter)
                 l_sMember = l_olDL.DLName & " (" & l_olDL.memberCount & " members)"
                 ' IsAMemberOf compares the whole entry, name and count, so a list is hidden here
                 ' only if both match a membership entry.
@@ -172,7 +172,7 @@ ProcError:
                     l_lngIndex = l_lngIndex + 1
                 End If
                 l_olDL = Nothing
-            Next l_Lngcounter
+            Next l_lngCounter
 			
 			l_olAppNameSpace = Nothing
 		Else
@@ -462,7 +462,7 @@ ProcError:
     Private Sub cmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSave.Click
         ' Remove contact from all groups and then add again
         Dim l_olDL As Object
-        Dim l_Lngcounter As Integer
+        Dim l_lngCounter As Integer
         Dim l_sMember As String
         Dim l_sEmail As String
         Dim l_olNameSpace As Outlook.NameSpace
@@ -489,8 +489,8 @@ ProcError:
         l_ssSafeContact = CreateObject("SSOutlook.SSSafeContactItem")
         l_ssSafeContact.item = m_olContact
 
-        For l_Lngcounter = 0 To m_allDLs.Count() - 1
-            l_olDL = m_allDLs.safeItem(l_Lngcounter)
+        For l_lngCounter = 0 To m_allDLs.Count() - 1
+            l_olDL = m_allDLs.safeItem(l_lngCounter)
             ' The text rebuilt here must match the list box exactly, count included. Entries moved
             ' in by cmdAdd show the loaded count plus one, so a list is re-added only when
             ' memberCount + 1 equals the count on screen.
@@ -511,7 +511,7 @@ ProcError:
                 DistListManagerShared.DistListRoutines.WriteToLog(l_sLog, "SaveMemberships")
             End If
             l_olDL = Nothing
-        Next l_Lngcounter
+        Next l_lngCounter
 
         Exit Sub
 ProcError:

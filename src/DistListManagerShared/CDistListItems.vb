@@ -325,7 +325,7 @@ Err_Handler:
 			Dim J As Integer
 			Dim safeDL As Redemption.SafeDistList
 			Dim K As Integer
-			Dim tmp As String
+			Dim memberAddress As String
 			Dim recip As Object
 			Dim safeMAPIUtils As Object
 			
@@ -339,11 +339,11 @@ Err_Handler:
 				For K = 1 To safeDL.MemberCount
 					'UPGRADE_NOTE: Object member may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 					member = safeDL.GetMember(K)
-					tmp = LCase(member.Address)
-					If tmp = "" Then
+					memberAddress = LCase(member.Address)
+					If memberAddress = "" Then
 						' Members with no address are skipped so they never match an empty contact
 						' address slot.
-					ElseIf tmp = m_contactEmail1Address Then
+					ElseIf memberAddress = m_contactEmail1Address Then
 						recip = safeMAPIUtils.CreateRecipient(m_contactEmail1Address)
 						safeDL.RemoveMember(recip)
 						WriteToLog("Removed " & m_contactEmail1Address & _
@@ -355,7 +355,7 @@ Err_Handler:
 						' the start, so continuing over the shrunken list would reach past the
 						' end. Only the first matching member is removed from each list per call.
 						Exit For
-					ElseIf tmp = m_contactEmail2Address Then
+					ElseIf memberAddress = m_contactEmail2Address Then
 						recip = safeMAPIUtils.CreateRecipient(m_contactEmail2Address)
 						safeDL.RemoveMember(recip)
 						WriteToLog("Removed " & m_contactEmail2Address & _
@@ -364,7 +364,7 @@ Err_Handler:
 						'UPGRADE_NOTE: Object recip may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 						recip = Nothing
 						Exit For
-					ElseIf tmp = m_contactEmail3Address Then
+					ElseIf memberAddress = m_contactEmail3Address Then
 						recip = safeMAPIUtils.CreateRecipient(m_contactEmail3Address)
 						safeDL.RemoveMember(recip)
 						WriteToLog("Removed " & m_contactEmail3Address & _
